@@ -19,9 +19,9 @@ Public Class ExpandablePanel
     Inherits System.Web.UI.WebControls.Panel
     Implements INamingContainer
 
-    Protected myheader As Panel
-    Protected mycaption As Label
-    Protected WithEvents exbutton As Button
+    Protected myheader As New Panel
+    Protected mycaption As New Label
+    Protected WithEvents exbutton As New Button
 
     ' Fields for self-made properties (because the original ones are not visible)
     Private fHeight As Unit
@@ -34,7 +34,7 @@ Public Class ExpandablePanel
     ''' Receives every child control whose ID is not one of the panel's own four IDs (see
     ''' AddedControl).
     ''' </summary>
-    Public mycontent As Panel
+    Public mycontent As New Panel
 
     ' overloading the original properties to hide them in the designer
     <Browsable(False), Bindable(True), Category("Layout"), Description("Width"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> Public Overrides Property Width As Unit
