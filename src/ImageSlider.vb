@@ -163,7 +163,7 @@ Public Class ImageSlider
 			img.ImageUrl = CStr(myimglist.Item(index))
 		Catch ex As Exception
 			img.ImageUrl = CStr(myimglist.Item(Me.myimglist.Count))
-			index = Me.ImageListe.Count
+			index = Me.myimglist.Count
 		End Try
 		btnleft.Enabled = index > 1
 		btnright.Enabled = index < myimglist.Count
