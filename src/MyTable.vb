@@ -47,6 +47,7 @@ Public Class MyTable : Inherits Table : Implements INamingContainer
     Finally
       Me.Caption = mycaption
     End Try
+    RenderCaption(writer)
   End Sub
 
   Protected Sub RenderCaption(ByVal writer As System.Web.UI.HtmlTextWriter)
@@ -70,11 +71,11 @@ Public Class MyTable : Inherits Table : Implements INamingContainer
       If Not String.IsNullOrEmpty(fName) Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontFamily, fName)
       Dim fSize As FontUnit = fFont.Size
       If Not fSize.IsEmpty Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontSize, fFont.Size.ToString())
-      If fFont.Bold Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontStyle, "Bold")
+      If fFont.Bold Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontWeight, "Bold")
       If fFont.Italic Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontStyle, "Italic")
       If fFont.Overline Then writer.AddStyleAttribute(HtmlTextWriterStyle.TextDecoration, "Overline")
       If fFont.Underline Then writer.AddStyleAttribute(HtmlTextWriterStyle.TextDecoration, "Underline")
-      If fFont.Strikeout Then writer.AddStyleAttribute(HtmlTextWriterStyle.TextDecoration, "Strikeout")
+      If fFont.Strikeout Then writer.AddStyleAttribute(HtmlTextWriterStyle.TextDecoration, "line-through")
       ' The caption reuses the table's border width, style and colour, but only when a border
       ' style is set.
       If Me.BorderStyle <> BorderStyle.NotSet Then
