@@ -49,10 +49,10 @@ Public Class ImageSlider
 		End Get
 		Set(ByVal value As Unit)
 			MyBase.Width = value
-			' Each button is 20 wide, so 40 is left for the two of them. Only the number is used:
-			' 400px gives an image 360 pixels wide.
+			' Each button is 20 wide, so 40 is left for the two of them. The unit is kept: 400px gives
+			' an image 360px wide, 100% gives 60%.
 			If value.Value > 40 Then
-				img.Width = New Unit(value.Value - 40)
+				img.Width = New Unit(value.Value - 40, value.Type)
 			End If
 		End Set
 	End Property
@@ -103,7 +103,7 @@ Public Class ImageSlider
 		img.ID = Me.ID & "img"
 		img.CssClass = "img"
 		img.AlternateText = ""
-		If Width.Value > 40 Then img.Width = New Unit(Width.Value - 40)
+		If Width.Value > 40 Then img.Width = New Unit(Width.Value - 40, Width.Type)
 		img.Height = Me.Height
 		img.Attributes.Add("Style", "float: none;vertical-align:bottom;")
 		Me.Attributes.Add("Style", "display: inline;float: none;")
@@ -162,7 +162,7 @@ Public Class ImageSlider
 			index += 1
 			img.ImageUrl = CStr(myimglist.Item(index))
 		Catch ex As Exception
-			img.ImageUrl = CStr(myimglist.Item(Me.myimglist.Count))
+			If myimglist.Count > 0 Then img.ImageUrl = CStr(myimglist.Item(Me.myimglist.Count))
 			index = Me.myimglist.Count
 		End Try
 		btnleft.Enabled = index > 1

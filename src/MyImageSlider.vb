@@ -80,8 +80,9 @@ Public Class MyImageSlider
 		Set(ByVal value As Unit)
 			MyBase.Width = value
 			If value.Value > 40 Then
-				' This leaves 20 for each button: 400 gives an image 360 wide.
-				img.Width = New Unit(value.Value - 40)
+				' This leaves 20 for each button: 400px gives an image 360px wide. The unit is kept, so 100%
+				' gives 60%.
+				img.Width = New Unit(value.Value - 40, value.Type)
 			End If
 		End Set
 	End Property
@@ -129,7 +130,7 @@ Public Class MyImageSlider
 		img.ID = Me.ID & "img"
 		img.CssClass = "img"
 		img.AlternateText = ""
-		If Me.Width.Value > 40 Then img.Width = New Unit(Me.Width.Value - 40)
+		If Me.Width.Value > 40 Then img.Width = New Unit(Me.Width.Value - 40, Me.Width.Type)
 		img.Height = Me.Height
 		img.Attributes.Add("Style", "float: none;vertical-align:bottom;")
 		Me.Attributes.Add("Style", "display: inline;float: none;")
@@ -158,7 +159,7 @@ Public Class MyImageSlider
 			index += 1
 			img.ImageUrl = imagelist.Item(index)
 		Catch ex As Exception
-			img.ImageUrl = imagelist.Last
+			img.ImageUrl = imagelist.LastOrDefault
 			index = imagelist.Count - 1
 		End Try
 		btnleft.Enabled = index > 0
@@ -182,6 +183,7 @@ Public Class MyImageSlider
 		Dim appPath As New String("")
 		Dim fullpath As String
 		Dim searches() As String = searchpattern.Split(";"c)
+		imagelist.Clear()
 		appPath = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
 		' The URL is turned into a disk path below the application folder.
 		appPath &= ImageURL.Replace("~/", "")

@@ -25,6 +25,8 @@ Public Class SliderTests
         Assert.Matches("value=""◄""[^>]*disabled=""disabled""", output)
         Assert.Matches("<img [^>]*src=""img/a.jpg""[^>]*style=""height:200px;width:360px;", output)
         Assert.Contains("value=""►""", output)
+        output = ExpandablePanelTests.Html(New ImageSlider With {.ID = "s1", .Width = Unit.Percentage(100), .ImageListe = "a.jpg"})
+        Assert.Matches("<img [^>]*style=""width:60%;", output)
     End Sub
 
     <Fact> Public Sub ImageSliderPagesThroughItsList()
@@ -44,6 +46,9 @@ Public Class SliderTests
         Click(slider, "s1btnright")
         Assert.Contains("src=""img/a.jpg""", ExpandablePanelTests.Html(slider))
         Assert.False(Enabled(slider, "s1btnright"))
+        Dim empty = NewImageSlider("")
+        Click(empty, "s1btnright")
+        Assert.False(Enabled(empty, "s1btnright"))
     End Sub
 
     <Fact> Public Sub ImageSliderListDropsLineBreaksLeadingSpacesAndEmptyEntries()
@@ -55,7 +60,7 @@ Public Class SliderTests
     End Sub
 
     <Fact> Public Sub MyImageSliderPagesThroughAFolder()
-        Assert.Equal({"~/img/a.jpg", "~/img/b.png", "False", "~/img/a.jpg", "False", ""}, SiteDomain.Run(AddressOf PageThroughFolder))
+        Assert.Equal({"~/img/a.jpg", "60%", "~/img/b.png", "False", "~/img/a.jpg", "False", "", "False"}, SiteDomain.Run(AddressOf PageThroughFolder))
     End Sub
 
     ' Runs in the site's domain: its img folder holds two pictures and a text file.
@@ -64,15 +69,17 @@ Public Class SliderTests
         For Each file In {"a.jpg", "b.png", "c.txt"}
             IO.File.WriteAllText(HttpRuntime.AppDomainAppPath & "img/" & file, "")
         Next
-        Dim slider As New MyImageSlider With {.ID = "s2", .searchpattern = "*.jpg;*.png", .ImageURL = "~/img/"}
+        Dim slider As New MyImageSlider With {.ID = "s2", .Width = Unit.Percentage(100), .searchpattern = "*.jpg;*.png", .ImageURL = "~/img/"}
         Dim image = CType(slider.FindControl("s2img"), WebControls.Image)
-        Dim seen As New List(Of String) From {image.ImageUrl}
+        Dim seen As New List(Of String) From {image.ImageUrl, image.Width.ToString()}
         Click(slider, "s2btnright")
         seen.AddRange({image.ImageUrl, Enabled(slider, "s2btnright").ToString()})
         Click(slider, "s2btnleft")
         seen.AddRange({image.ImageUrl, Enabled(slider, "s2btnleft").ToString()})
         Dim empty As New MyImageSlider With {.ID = "s3", .searchpattern = "*.gif", .ImageURL = "~/img/"}
         seen.Add(CType(empty.FindControl("s3img"), WebControls.Image).ImageUrl)
+        Click(empty, "s3btnright")
+        seen.Add(Enabled(empty, "s3btnright").ToString())
         Return seen.ToArray()
     End Function
 End Class
