@@ -81,14 +81,14 @@ Public Class MyTable : Inherits Table : Implements INamingContainer
       If Me.BorderStyle <> BorderStyle.NotSet Then
         writer.AddStyleAttribute(HtmlTextWriterStyle.BorderWidth, Me.BorderWidth.ToString())
         writer.AddStyleAttribute(HtmlTextWriterStyle.BorderStyle, Me.BorderStyle.ToString())
-        writer.AddStyleAttribute(HtmlTextWriterStyle.BorderColor, Me.BorderColor.Name)
+        writer.AddStyleAttribute(HtmlTextWriterStyle.BorderColor, ColorTranslator.ToHtml(Me.BorderColor))
       End If
+      ' Attributes and styles queued above attach to this tag, so they must be added before it
+      ' opens.
+      writer.RenderBeginTag(HtmlTextWriterTag.Caption)
+      writer.Write(text)
+      writer.RenderEndTag()
     End If
-    ' Attributes and styles queued above attach to this tag, so they must be added before it
-    ' opens.
-    writer.RenderBeginTag(HtmlTextWriterTag.Caption)
-    writer.Write(text)
-    writer.RenderEndTag()
   End Sub
 
 End Class

@@ -20,10 +20,10 @@ Public Class MyTableTests
         table.CaptionFont.Bold = True
         table.BorderStyle = BorderStyle.Solid
         table.BorderWidth = Unit.Parse("1px")
-        table.BorderColor = Color.Red
+        table.BorderColor = Color.FromArgb(&H12, &H34, &H56)
         Dim output = ExpandablePanelTests.Html(table)
-        Assert.Matches("^<table id=""t1"" style=""border-color:Red;border-width:1px;border-style:Solid;"">\s*" &
-            "<caption align=""Left"" style=""font-family:Arial;font-size:14pt;font-weight:Bold;border-width:1px;border-style:Solid;border-color:Red;"">\s*Prices\s*</caption>\s*" &
+        Assert.Matches("^<table id=""t1"" style=""border-color:#123456;border-width:1px;border-style:Solid;"">\s*" &
+            "<caption align=""Left"" style=""font-family:Arial;font-size:14pt;font-weight:Bold;border-width:1px;border-style:Solid;border-color:#123456;"">\s*Prices\s*</caption>\s*" &
             "<tr>\s*<td>Tea</td>", output)
         Assert.Single(System.Text.RegularExpressions.Regex.Matches(output, "<caption"))
     End Sub
