@@ -88,11 +88,11 @@ Public Class ExpandablePanel
             Me.ViewState.Item("fLeft") = value
         End Set
     End Property
-    <DescriptionAttribute("Expanded"), BrowsableAttribute(True), DefaultValue(True), BindableAttribute(True), CategoryAttribute("Layout"), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible), PersistenceModeAttribute(PersistenceMode.Attribute)> _
+    <DescriptionAttribute("Expanded"), BrowsableAttribute(True), DefaultValue(False), BindableAttribute(True), CategoryAttribute("Layout"), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible), PersistenceModeAttribute(PersistenceMode.Attribute)> _
     Public Property expanded As Boolean
         Get
             ' An unset entry converts to False, so the panel reads as collapsed until expanded is
-            ' assigned; DefaultValue(True) only affects designer persistence.
+            ' assigned, as DefaultValue(False) tells the designer.
             Return CType(ViewState.Item("expanded"), Boolean)
         End Get
         Set(ByVal value As Boolean)
@@ -224,9 +224,9 @@ Public Class ExpandablePanel
             exbutton.Text = "▼"
             expanded = False
         Else
-            ' Only the numeric values are added and the result is in pixels, e.g. fHeight 30 and
-            ' header 30 give 60px.
-            Me.Height = New Unit(fHeight.Value + myheader.Height.Value)
+            ' Only the numeric values are added and the result is in pixels, e.g. content 100 and
+            ' header 30 give 130px.
+            Me.Height = New Unit(cHeight.Value + myheader.Height.Value)
             Me.mycontent.Visible = True
             exbutton.Text = "▲"
             ' Kept in ViewState, so the next postback and Render see the new state.

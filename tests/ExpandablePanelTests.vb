@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports System.IO
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -39,6 +40,8 @@ Public Class ExpandablePanelTests
         ClickButton(panel)
         Dim output = Html(panel)
         Assert.Contains("value=""▲""", output)
+        ' The designer writes the expanded state into the page's markup.
+        Assert.True(TypeDescriptor.GetProperties(panel)("expanded").ShouldSerializeValue(panel))
         Assert.Matches("<div id=""p1_p1mycontent"" class=""mycontent"" style=""[^""]*height:100px;[^""]*overflow:auto;", output)
         Assert.Contains("Inside the panel", output)
         ClickButton(panel)
