@@ -31,8 +31,8 @@ Public Class FileChooserEditor
 
 
         Using form As FileBrowserDlg = New FileBrowserDlg(value, provider)
-            ' On OK the result is SelectedFiles, built only from Browse picks; text typed into the
-            ' box is not returned. If nothing was picked, the result is "".
+            ' On OK the result is SelectedFiles: the incoming value with the Browse picks appended;
+            ' text typed into the box is not returned.
             If (visualizer.ShowDialog(form) = System.Windows.Forms.DialogResult.OK) Then
                 Return form.SelectedFiles
             Else
@@ -59,6 +59,7 @@ Class FileBrowserDlg
 
     Public Sub New(ByVal value As Object, ByVal provider As IServiceProvider)
         prov = provider
+        SelectedFiles = CStr(value)
         InitControls(value)
     End Sub
 
@@ -138,11 +139,15 @@ Class FileBrowserDlg
 
         If (dResult = System.Windows.Forms.DialogResult.OK) Then
             For Each cFile In MyFileDialog.FileNames
-                ' Picks accumulate: earlier selections are kept and the new ones are appended.
-                Me.SelectedFiles = SelectedFiles + ChangePath(cFile) + ";"
-                Me.CollectionView.Text += ChangePath(cFile) + ";"
+                ' Picks accumulate: earlier selections are kept and the new ones are appended. A
+                ' file outside the project root is left out.
+                If ChangePath(cFile).Length > 0 Then
+                    Me.SelectedFiles = SelectedFiles + ChangePath(cFile) + ";"
+                    Me.CollectionView.Text += ChangePath(cFile) + ";"
+                End If
             Next
         End If
+        MyFileDialog.Dispose()
     End Sub
     ' converts path to web-path
     Private Function ChangePath(ByVal value As String) As String
@@ -153,9 +158,9 @@ Class FileBrowserDlg
 
         AppPath = MyWebApp.RootProjectItem.PhysicalPath
         ' With root C:\Site\, C:\Site\img\a.png becomes ~/img/a.png. A file outside the root gives
-        ' "", so the caller still appends a bare ";".
+        ' "", and the caller leaves it out.
         If (value.StartsWith(AppPath, StringComparison.OrdinalIgnoreCase)) Then
-            OutPath = value.Replace(AppPath, "~/")
+            OutPath = "~/" & value.Substring(AppPath.Length)
             OutPath = OutPath.Replace("\", "/")
 
         End If
@@ -187,7 +192,7 @@ Public Class FolderEditor
         Using fBox As FolderBrowserDlg = New FolderBrowserDlg(CStr(value))
             If (edSvc.ShowDialog(fBox) = System.Windows.Forms.DialogResult.OK) Then
                 ' Cancel falls through and returns the incoming value unchanged.
-                Return PreparePath(fBox.Folder.Text)
+                Return PreparePath(fBox.Folder.Text, provider)
             End If
             Return value
         End Using
@@ -195,18 +200,18 @@ Public Class FolderEditor
     End Function
 
     ''' <summary>
-    ''' Same mapping as ChangePath, but the root comes from Server.MapPath of the control's template
-    ''' directory; a folder outside that root gives "".
+    ''' Same mapping as ChangePath, with the root from the designer's web application service; a
+    ''' folder outside that root gives "".
     ''' </summary>
-    Private Function PreparePath(ByVal value As String) As String
+    Private Function PreparePath(ByVal value As String, ByVal provider As IServiceProvider) As String
         Dim MyPage As Page = New Page()
         Dim MyControl As System.Web.UI.Control = New System.Web.UI.Control()
         Dim AppPath As String = New String(CType("", Char()))
         Dim OutPath As String = New String(CType("", Char()))
 
-        AppPath = MyPage.Server.MapPath(MyControl.AppRelativeTemplateSourceDirectory)
+        AppPath = CType(provider.GetService(GetType(IWebApplication)), IWebApplication).RootProjectItem.PhysicalPath
         If (value.StartsWith(AppPath, StringComparison.OrdinalIgnoreCase)) Then
-            OutPath = value.Replace(AppPath, "~/")
+            OutPath = "~/" & value.Substring(AppPath.Length)
             OutPath = OutPath.Replace("\", "/")
         End If
         MyPage.Dispose()

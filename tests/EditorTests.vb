@@ -1,7 +1,6 @@
 Imports System.ComponentModel.Design
 Imports System.Drawing
 Imports System.Drawing.Design
-Imports System.Web
 Imports System.Windows.Forms
 Imports System.Windows.Forms.Design
 Imports Xunit
@@ -9,24 +8,22 @@ Imports Xunit
 Public Class EditorTests
 
     ''' <summary>
-    ''' The test's own editor service: shows the editor's dialog, types into its text box when given
-    ''' a text, and clicks the named button.
+    ''' The design host's service provider, with the site at /site/, whose editor service shows the
+    ''' editor's dialog, types into its text box when given a text, and clicks the named button.
     ''' </summary>
     Private Class ClosingEditorService
-        Implements IServiceProvider, IWindowsFormsEditorService
+        Inherits DesignHost.Designer
+        Implements IWindowsFormsEditorService
 
         Private ReadOnly button As String, typed As String
 
         Public Sub New(button As String, Optional typed As String = Nothing)
+            MyBase.New("/site/")
             Me.button = button
             Me.typed = typed
         End Sub
 
-        Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
-            Return If(serviceType Is GetType(IWindowsFormsEditorService), Me, Nothing)
-        End Function
-
-        Public Function ShowDialog(dialog As Form) As DialogResult Implements IWindowsFormsEditorService.ShowDialog
+        Private Function ClickThrough(dialog As Form) As DialogResult Implements IWindowsFormsEditorService.ShowDialog
             AddHandler dialog.Shown,
                 Sub()
                     If typed IsNot Nothing Then dialog.Controls.OfType(Of TextBox)().Single().Text = typed
@@ -34,12 +31,6 @@ Public Class EditorTests
                 End Sub
             Return dialog.ShowDialog()
         End Function
-
-        Public Sub DropDownControl(control As Control) Implements IWindowsFormsEditorService.DropDownControl
-        End Sub
-
-        Public Sub CloseDropDown() Implements IWindowsFormsEditorService.CloseDropDown
-        End Sub
     End Class
 
     <Fact> Public Sub NoEditorServiceGivesNothingAndCancelGivesTheValueBack()
@@ -49,19 +40,15 @@ Public Class EditorTests
         Next
     End Sub
 
-    <Fact> Public Sub FileChooserOkWithoutPickGivesEmpty()
-        Assert.Equal("", New FileChooserEditor().EditValue(Nothing, New ClosingEditorService("OKButton"), "~/img/a.jpg;"))
+    <Fact> Public Sub FileChooserOkWithoutPickKeepsTheValue()
+        Assert.Equal("~/img/a.jpg;", New FileChooserEditor().EditValue(Nothing, New ClosingEditorService("OKButton"), "~/img/a.jpg;"))
     End Sub
 
+    ' As in the designer, there is no current request.
     <Fact> Public Sub FolderEditorMapsFoldersUnderTheSite()
-        Assert.Equal({"~/img", ""}, SiteDomain.Run(AddressOf EditFolders))
+        Assert.Equal("~/img", New FolderEditor().EditValue(Nothing, New ClosingEditorService("OKButton", "/site/img"), "~/start"))
+        Assert.Equal("", New FolderEditor().EditValue(Nothing, New ClosingEditorService("OKButton", "/tmp"), "~/start"))
     End Sub
-
-    ' Runs in the site's domain, as the design host calls the editor.
-    Private Shared Function EditFolders() As String()
-        Return {HttpRuntime.AppDomainAppPath & "img", IO.Path.GetTempPath()}.Select(
-            Function(folder) CStr(New FolderEditor().EditValue(Nothing, New ClosingEditorService("OKButton", folder), "~/start"))).ToArray()
-    End Function
 
     <Fact> Public Sub ToolboxBitmapsAreEmbedded()
         For Each control In {GetType(ExpandablePanel), GetType(ImageSlider), GetType(MyImageSlider), GetType(MyTable)}

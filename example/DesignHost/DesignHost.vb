@@ -1,12 +1,8 @@
 ' The design host: a plain stand-in for the web designer that loads MyControls' design-time editors.
-' It plays only the designer's part in calling an editor: the services it hands to EditValue, and
-' the ASP.NET application domain of the example site, with a current request, that FolderEditor's
-' Server.MapPath needs.
+' It plays only the designer's part in calling an editor: the services it hands to EditValue.
 Imports System.Configuration
 Imports System.Drawing.Design
 Imports System.IO
-Imports System.Web
-Imports System.Web.Hosting
 Imports System.Web.UI.Design
 Imports System.Windows.Forms
 Imports System.Windows.Forms.Design
@@ -21,23 +17,25 @@ Module Program
         End If
         ' This program lies in the site's bin folder; the site is the folder above it.
         Dim site = Path.GetDirectoryName(Path.GetDirectoryName(GetType(Program).Assembly.Location)) & "/"
-        Dim host = CType(ApplicationHost.CreateApplicationHost(GetType(Designer), "/", site), Designer)
-        Console.WriteLine(host.Edit(args(0), If(args.Length > 1, args(1), "")))
+        Console.WriteLine(New Designer(site).Edit(args(0), If(args.Length > 1, args(1), "")))
         Return 0
     End Function
 End Module
 
 ''' <summary>
-''' Lives in the site's application domain and is the service provider that the editors are given:
-''' the editor service shows their dialogs modally, and the site is the web application and its
-''' root project item.
+''' The service provider that the editors are given: the editor service shows their dialogs
+''' modally, and the site is the web application and its root project item.
 ''' </summary>
 Public Class Designer
-    Inherits MarshalByRefObject
     Implements IWindowsFormsEditorService, IWebApplication, IProjectItem
 
+    Private ReadOnly site As String
+
+    Public Sub New(site As String)
+        Me.site = site
+    End Sub
+
     Public Function Edit(kind As String, value As String) As String
-        HttpContext.Current = New HttpContext(New SimpleWorkerRequest("Default.aspx", "", TextWriter.Null))
         Dim editor As UITypeEditor = If(kind = "files", New FileChooserEditor(), CType(New FolderEditor(), UITypeEditor))
         Return CStr(editor.EditValue(Nothing, Me, value))
     End Function
@@ -95,7 +93,7 @@ Public Class Designer
     ' The site's folder, with a trailing slash.
     Public ReadOnly Property PhysicalPath As String Implements IProjectItem.PhysicalPath
         Get
-            Return HttpRuntime.AppDomainAppPath
+            Return site
         End Get
     End Property
 End Class
