@@ -141,9 +141,10 @@ Class FileBrowserDlg
             For Each cFile In MyFileDialog.FileNames
                 ' Picks accumulate: earlier selections are kept and the new ones are appended. A
                 ' file outside the project root is left out.
-                If ChangePath(cFile).Length > 0 Then
-                    Me.SelectedFiles = SelectedFiles + ChangePath(cFile) + ";"
-                    Me.CollectionView.Text += ChangePath(cFile) + ";"
+                Dim webPath As String = ChangePath(cFile)
+                If webPath.Length > 0 Then
+                    Me.SelectedFiles = SelectedFiles + webPath + ";"
+                    Me.CollectionView.Text += webPath + ";"
                 End If
             Next
         End If
@@ -204,8 +205,6 @@ Public Class FolderEditor
     ''' folder outside that root gives "".
     ''' </summary>
     Private Function PreparePath(ByVal value As String, ByVal provider As IServiceProvider) As String
-        Dim MyPage As Page = New Page()
-        Dim MyControl As System.Web.UI.Control = New System.Web.UI.Control()
         Dim AppPath As String = New String(CType("", Char()))
         Dim OutPath As String = New String(CType("", Char()))
 
@@ -214,8 +213,6 @@ Public Class FolderEditor
             OutPath = "~/" & value.Substring(AppPath.Length)
             OutPath = OutPath.Replace("\", "/")
         End If
-        MyPage.Dispose()
-        MyControl.Dispose()
         Return OutPath
     End Function
 

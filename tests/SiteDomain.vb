@@ -4,7 +4,7 @@ Imports System.Web.Hosting
 
 ''' <summary>
 ''' Runs a Shared function inside an ASP.NET application domain for a new site folder, with a current
-''' request, as the site's server and the design host run the controls and editors.
+''' request, as the site's server runs the controls.
 ''' </summary>
 Public Class SiteDomain
     Inherits MarshalByRefObject
