@@ -126,7 +126,6 @@ Class FileBrowserDlg
     Private Sub BrowseButton_OnClick(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseButton.Click
 
         Dim MyFileDialog As OpenFileDialog = New OpenFileDialog()
-        Dim MyPage As Page = New Page()
         Dim dResult As DialogResult
         Dim cFile As String
 
@@ -152,8 +151,8 @@ Class FileBrowserDlg
     End Sub
     ' converts path to web-path
     Private Function ChangePath(ByVal value As String) As String
-        Dim AppPath As String = New String(CType("", Char()))
-        Dim OutPath As String = New String(CType("", Char()))
+        Dim AppPath As String
+        Dim OutPath As String = ""
         ' The project root comes from the designer's web application service.
         Dim MyWebApp As IWebApplication = CType(prov.GetService(GetType(System.Web.UI.Design.IWebApplication)), IWebApplication)
 
@@ -205,8 +204,8 @@ Public Class FolderEditor
     ''' folder outside that root gives "".
     ''' </summary>
     Private Function PreparePath(ByVal value As String, ByVal provider As IServiceProvider) As String
-        Dim AppPath As String = New String(CType("", Char()))
-        Dim OutPath As String = New String(CType("", Char()))
+        Dim AppPath As String
+        Dim OutPath As String = ""
 
         AppPath = CType(provider.GetService(GetType(IWebApplication)), IWebApplication).RootProjectItem.PhysicalPath
         If (value.StartsWith(AppPath, StringComparison.OrdinalIgnoreCase)) Then

@@ -1,4 +1,3 @@
-Imports System.Web.UI
 Imports System.Windows.Forms
 
 Partial Friend Class FolderBrowserDlg
@@ -15,7 +14,6 @@ Partial Friend Class FolderBrowserDlg
 	Private Sub BrowseButton_OnClick(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseButton.Click
 		Dim result As DialogResult
 		Dim FBrowse As New System.Windows.Forms.FolderBrowserDialog
-		Dim MyPage As New Page
 		FBrowse.ShowNewFolderButton = False
 		FBrowse.Description = "Select Imagefolder"
 		' Only an OK result copies the chosen path, so Cancel keeps the earlier text.

@@ -118,15 +118,15 @@ Public Class ImageSlider
 		' Line feeds are dropped and lines are joined with nothing between them. Entries must
 		' therefore be split by ';', not by line breaks. "a.jpg;" CR LF "  b.jpg" becomes
 		' "a.jpg;b.jpg".
-		Lines = inlist.Split(Chr(13))
+		Lines = inlist.Split(ControlChars.Cr)
 		'Entfernt alle Leerzeichen am Zeilenanfang
 		Dim tmpline As String = ""
 		Dim tmpcode As String = ""
 		Dim c As Integer = 0
 		For c = 0 To Lines.Count - 1
-			tmpline = Lines(c).Replace(Chr(10), "").Replace(Chr(10), "")
+			tmpline = Lines(c).Replace(ControlChars.Lf, "")
 			' Only leading spaces are removed. Trailing spaces stay part of the file name.
-			tmpline = tmpline.TrimStart(Chr(32))
+			tmpline = tmpline.TrimStart(" "c)
 			tmpcode &= tmpline
 		Next
 		'List werden mit ; getrennt

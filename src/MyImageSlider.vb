@@ -167,8 +167,8 @@ Public Class MyImageSlider
 	End Sub
 
 	Private Function PreparePath(ByVal value As String) As String
-		Dim outstring As New String("")
-		Dim appPath As New String("")
+		Dim outstring As String = ""
+		Dim appPath As String
 		appPath = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
 		' Only files under the application folder get a "~/" URL; all others give an empty string.
 		' With base "C:\site\", "C:\site\img\a.jpg" becomes "~/img/a.jpg".
@@ -180,8 +180,7 @@ Public Class MyImageSlider
 	End Function
 
 	Private Sub GetFolder()
-		Dim appPath As New String("")
-		Dim fullpath As String
+		Dim appPath As String
 		Dim searches() As String = searchpattern.Split(";"c)
 		imagelist.Clear()
 		appPath = AppDomain.CurrentDomain.SetupInformation.ApplicationBase

@@ -30,7 +30,7 @@ Public Class MyTable : Inherits Table : Implements INamingContainer
     Get
       ' Hands back the same instance every time, so markup or designer subproperties such as
       ' CaptionFont-Bold change the font this control later renders.
-      Return CType(fFont, System.Web.UI.WebControls.FontInfo)
+      Return fFont
     End Get
   End Property
 
@@ -52,8 +52,7 @@ Public Class MyTable : Inherits Table : Implements INamingContainer
 
   Protected Sub RenderCaption(ByVal writer As System.Web.UI.HtmlTextWriter)
     Dim text As String = Me.Caption
-    If text.Length = 0 Then ' Nothing to render
-    Else
+    If text.Length > 0 Then
       Dim alignString As String
 
       Dim align As TableCaptionAlign = Me.CaptionAlign
@@ -70,7 +69,7 @@ Public Class MyTable : Inherits Table : Implements INamingContainer
       Dim fName As String = fFont.Name
       If Not String.IsNullOrEmpty(fName) Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontFamily, fName)
       Dim fSize As FontUnit = fFont.Size
-      If Not fSize.IsEmpty Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontSize, fFont.Size.ToString())
+      If Not fSize.IsEmpty Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontSize, fSize.ToString())
       If fFont.Bold Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontWeight, "Bold")
       If fFont.Italic Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontStyle, "Italic")
       If fFont.Overline Then writer.AddStyleAttribute(HtmlTextWriterStyle.TextDecoration, "Overline")
