@@ -24,11 +24,11 @@ Public Class ExpandablePanel
     Protected WithEvents exbutton As New Button
 
     ' Fields for self-made properties (because the original ones are not visible)
-    Private fHeight As Unit
-    Private fWidth As Unit
+    Private fHeaderHeight As Unit
+    Private fHeaderWidth As Unit
     Private fLeft As Boolean
     Private fCaption As String
-    Private cHeight As Unit
+    Private fContentHeight As Unit
 
     ''' <summary>
     ''' Receives every child control whose ID is not one of the panel's own four IDs (see
@@ -102,35 +102,35 @@ Public Class ExpandablePanel
     <DescriptionAttribute("Height"), BrowsableAttribute(True), BindableAttribute(True), CategoryAttribute("Layout"), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible), DefaultValue(GetType(Unit), "30px"), PersistenceModeAttribute(PersistenceMode.Attribute)> _
     Public Property HeaderHeight As Unit
         Get
-            Return Me.fHeight
+            Return Me.fHeaderHeight
         End Get
         Set(ByVal value As Unit)
-            Me.fHeight = value
+            Me.fHeaderHeight = value
             Me.myheader.Height = value
         End Set
     End Property
     <DescriptionAttribute("Width"), BrowsableAttribute(True), BindableAttribute(True), CategoryAttribute("Layout"), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible), DefaultValue(GetType(Unit), "500px"), PersistenceModeAttribute(PersistenceMode.Attribute)> _
     Public Property HeaderWidth As Unit
         Get
-            Return Me.fWidth
+            Return Me.fHeaderWidth
         End Get
         Set(ByVal value As Unit)
-            ' One width drives content, header and outer panel; fWidth also positions the button
+            ' One width drives content, header and outer panel; fHeaderWidth also positions the button
             ' in Render.
             Me.mycontent.Width = value
             Me.myheader.Width = value
             Me.Width = value
-            Me.fWidth = value
+            Me.fHeaderWidth = value
         End Set
     End Property
     <DescriptionAttribute("Height"), BrowsableAttribute(True), BindableAttribute(True), CategoryAttribute("Layout"), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible), DefaultValue(GetType(Unit), "100px"), PersistenceModeAttribute(PersistenceMode.Attribute)> _
     Public Property ContentHeight As Unit
         Get
-            Return Me.cHeight
+            Return Me.fContentHeight
         End Get
         Set(ByVal value As Unit)
             Me.mycontent.Height = value
-            Me.cHeight = value
+            Me.fContentHeight = value
         End Set
     End Property
 
@@ -226,7 +226,7 @@ Public Class ExpandablePanel
         Else
             ' Only the numeric values are added and the result is in pixels, e.g. content 100 and
             ' header 30 give 130px.
-            Me.Height = New Unit(cHeight.Value + myheader.Height.Value)
+            Me.Height = New Unit(fContentHeight.Value + myheader.Height.Value)
             Me.mycontent.Visible = True
             exbutton.Text = "▲"
             ' Kept in ViewState, so the next postback and Render see the new state.
@@ -241,7 +241,7 @@ Public Class ExpandablePanel
 
         ' Right-aligns the button with a 25px margin, e.g. width 500 and button 25 give 500 − 25 −
         ' 25 = 450px. Only .Value is used, so a percentage width is treated as pixels.
-        buttonLeft = fWidth.Value - exbutton.Width.Value - 25
+        buttonLeft = fHeaderWidth.Value - exbutton.Width.Value - 25
 
         ' At a width of 50 or less no position style is written and the button stays in normal
         ' flow.

@@ -22,10 +22,10 @@ Public Class FileChooserEditor
     End Function
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
-        Dim visualizer As System.Windows.Forms.Design.IWindowsFormsEditorService = CType(provider.GetService(GetType(System.Windows.Forms.Design.IWindowsFormsEditorService)), System.Windows.Forms.Design.IWindowsFormsEditorService)
+        Dim edSvc As System.Windows.Forms.Design.IWindowsFormsEditorService = CType(provider.GetService(GetType(System.Windows.Forms.Design.IWindowsFormsEditorService)), System.Windows.Forms.Design.IWindowsFormsEditorService)
         ' Outside a designer host there is no editor service, and Nothing is returned instead of
         ' the incoming value.
-        If visualizer Is Nothing Then
+        If edSvc Is Nothing Then
             Return Nothing
         End If
 
@@ -33,7 +33,7 @@ Public Class FileChooserEditor
         Using form As FileBrowserDlg = New FileBrowserDlg(value, provider)
             ' On OK the result is SelectedFiles: the incoming value with the Browse picks appended;
             ' text typed into the box is not returned.
-            If (visualizer.ShowDialog(form) = System.Windows.Forms.DialogResult.OK) Then
+            If (edSvc.ShowDialog(form) = System.Windows.Forms.DialogResult.OK) Then
                 Return form.SelectedFiles
             Else
                 ' Cancel leaves the property unchanged.
