@@ -15,10 +15,10 @@ Imports System.Web.UI.WebControls
 <PersistChildren(True)> _
 <Description("Ausklappbares Panel")> _
 Public Class ExpandablePanel
-    ' Fields with WebForms events
     Inherits System.Web.UI.WebControls.Panel
     Implements INamingContainer
 
+    ' Fields with WebForms events
     Protected myheader As New Panel
     Protected mycaption As New Label
     Protected WithEvents exbutton As New Button

@@ -174,7 +174,7 @@ End Class
 Public Class FolderEditor
     Inherits UITypeEditor
 
-    ' #Region "UITypeEditor Members"
+    ' UITypeEditor Members
     Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
         Return UITypeEditorEditStyle.Modal
     End Function
