@@ -53,9 +53,9 @@ Class FileBrowserDlg
     Private CollectionView As TextBox
     Private prov As IServiceProvider
     ''' <summary>
-    ''' Each pick appends "path;", so the value always ends with ';', e.g. "~/a.aspx;~/img/b.png;".
+    ''' Starts as the incoming value; each pick appends "path;", e.g. "~/a.aspx;~/img/b.png;".
     ''' </summary>
-    Public SelectedFiles As String = ""
+    Public SelectedFiles As String
 
     Public Sub New(ByVal value As Object, ByVal provider As IServiceProvider)
         prov = provider
